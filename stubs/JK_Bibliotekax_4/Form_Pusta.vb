@@ -1,5 +1,5 @@
 ' Stand-in for the maker's library JK_Bibliotekax_4: the empty base form of its programs, with the
-' status bar, the Opcje menu (settings window, start with the system) and the settings window.
+' status bar and its Opcje menu: the settings window and the start with the system.
 Public Class Form_Pusta
     Inherits Form
 
