@@ -238,9 +238,11 @@ Public Class Testy_Form1
         Dim f As Form1 = Uruchom()
         Assert.True(f.ShowInTaskbar)
 
-        f.WindowState = FormWindowState.Minimized
-
-        Czekaj(Function() Not f.ShowInTaskbar)
+        ' Asked again until the window manager, which may not manage the new window yet, does it.
+        Czekaj(Function()
+                   f.WindowState = FormWindowState.Minimized
+                   Return Not f.ShowInTaskbar
+               End Function)
     End Sub
 
     <Fact>
