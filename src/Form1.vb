@@ -88,8 +88,17 @@ Public Class Form1
 
         Dim CATALOG_Wysłane As String = JK_LastChar(Rejestr_Odczytaj("Katalog wysłanych na dysku", False).ToString.Trim, "\")
 
-        Dim Plik() As String = IO.Directory.GetFiles(CATALOG_Dysk, "*.csv")
-        If Plik.Length > 0 Then
+        ' A missing or unreadable source folder is logged as a failed run, which still closes the
+        ' log and restarts the timer below.
+        Dim Plik() As String = Nothing
+        Try
+            Plik = IO.Directory.GetFiles(CATALOG_Dysk, "*.csv")
+        Catch ex As Exception
+            NotifyIcon1.ShowBalloonTip(150000, Me.Text, "Zakończono eksport danych." & vbCrLf & vbCrLf & "Eksport z błędami! [" & CATALOG_Dysk & "] " & vbNewLine & ex.Message, ToolTipIcon.Info)
+
+            LOG.WriteLine(Format(Now, "yyyy-MM-dd HH:mm:ss") & " ; Zakończono eksport danych.Eksport z błędami! [" & CATALOG_Dysk & "] " & vbNewLine & ex.Message)
+        End Try
+        If Plik IsNot Nothing AndAlso Plik.Length > 0 Then
             For Each _Plik As String In Plik
                 ' Keeps only the name after the last backslash. That name is appended to the FTP
                 ' address, the source folder and the archive folder.
@@ -111,11 +120,9 @@ Public Class Form1
                     ' Copy the contents of the file to the request stream.
                     Dim fileContents As Byte() =
                         System.IO.File.ReadAllBytes(CATALOG_Dysk & _Plik)
-                    Dim requestStream As System.IO.Stream = request.GetRequestStream
-
-                    requestStream.Write(fileContents, 0, fileContents.Length)
-                    requestStream.Close()
-                    requestStream.Dispose()
+                    Using requestStream As System.IO.Stream = request.GetRequestStream
+                        requestStream.Write(fileContents, 0, fileContents.Length)
+                    End Using
 
                     ' The file is moved only after the upload stream closed without an exception,
                     ' so a failed file stays in the source folder for the next run. A file with
@@ -138,7 +145,7 @@ Public Class Form1
 
                 Application.DoEvents()
             Next
-        Else
+        ElseIf Plik IsNot Nothing Then
             NotifyIcon1.ShowBalloonTip(1500, Me.Text, "Zakończono eksport danych." & vbCrLf & _
                                                       vbCrLf & "Brak danych do eksportu.", ToolTipIcon.Info)
 

@@ -190,6 +190,20 @@ Public Class Testy_Form1
     End Sub
 
     <Fact>
+    Public Sub Brak_Katalogu_Loguje_Blad_I_Wznawia_Eksport_Automatyczny()
+        Ustaw()
+        Directory.Delete(_Dysk)
+        _Czy_Wersja_Demo = False
+        Dim f As Form1 = Uruchom()
+        f.CheckBox_Automat.Checked = True
+
+        f.Button_Eksportuj.PerformClick()
+
+        Assert.Contains(" ; Zakończono eksport danych.Eksport z błędami! [", Log)
+        Assert.True(f.Timer1.Enabled)
+    End Sub
+
+    <Fact>
     Public Sub Eksport_Automatyczny_Odlicza_I_Wysyla_Przy_Zerze()
         Ustaw()
         Plik("a.csv")
