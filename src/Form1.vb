@@ -18,7 +18,7 @@ Public Class Form1
         Label_kolejne.Visible = True
     End Sub
 
-    Private Sub Form_Export_OPT1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         JK_Status_Bar.Visible = True
         TSL_Status.Visible = True
         TSL_Status.Text = "Oczekiwanie na eksport..."
