@@ -24,7 +24,7 @@ Public Class Form1
         TSL_Status.Text = "Oczekiwanie na eksport..."
 
         Rejestr_Zapisz("Parametry2", JK_Kr(JK_Kr(Now.ToString & 12345, True, ""), True, ""), False)
-        Me.Text = ("Eksport plików na FTP [ver." & My.Application.Info.Version.ToString) & "]" & IIf(_Czy_Wersja_Demo, "  wersja demo", "")
+        Me.Text = "Eksport plików na FTP [ver." & My.Application.Info.Version.ToString & "]" & IIf(_Czy_Wersja_Demo, "  wersja demo", "")
 
         If Not Rejestr_Czy_jest("Interwal", False) Then
             Rejestr_Zapisz("Interwal", 60, False)
